@@ -83,7 +83,7 @@ Public Class AutoUpdate
                     Button1.Enabled = True
                     tmrCheck.Enabled = False
                     btnPlay.Text = "D/L New Launcher!"
-                    WriteLog("Old launcher detected... Halting Launcher.", Nothing)
+                    WriteLog("Old launcher detected... Halting Launcher.")
                     Exit Sub
                 End If
             Catch ex As Exception
@@ -230,7 +230,7 @@ Public Class AutoUpdate
                                     Button1.Enabled = True
                                     btnPlay.Text = "Cannot Launch!"
                                     tmrCheck.Enabled = False
-                                    WriteLog("The file could not be download and verified with a valid checksum. This is most likely either due to the zip file being corrupt after download (Possibly AV block), or the actual update has an incorrect CRC check causing this issue.", Nothing)
+                                    WriteLog("The file could not be download and verified with a valid checksum. This is most likely either due to the zip file being corrupt after download (Possibly AV block), or the actual update has an incorrect CRC check causing this issue.")
                                     Exit Sub
                                 End If
                                 If File.Exists(CPath & "package.zip") Then
@@ -277,7 +277,7 @@ Public Class AutoUpdate
                                     If File.Exists(CPath & "Ember Online.tmp") Then
                                         File.Delete(CPath & "Ember Online.tmp")
                                     End If
-                                    WriteLog("The actual EXE file checksum is invaild or does not exist.", Nothing)
+                                    WriteLog("The actual EXE file checksum is invaild or does not exist.")
                                     Exit Sub
                                 Else
                                     File.Delete(CPath & "Ember Online.exe")
@@ -331,7 +331,7 @@ Public Class AutoUpdate
                         finished = True
                         Button1.Enabled = True
                         tmrCheck.Enabled = False
-                        WriteLog("We are most likely missing updates that don't exist. No general exception.", Nothing)
+                        WriteLog("We are most likely missing updates that don't exist. No general exception.")
                         btnPlay.Text = "Cannot Launch!"
                     End If
                 End If

@@ -10,7 +10,7 @@ Namespace My
 
             If (assemblyName.Name = "CircularProgressBar") Then
                 Return System.Reflection.Assembly.Load(My.Resources.CircularProgressBar)
-            ElseIf (assemblyName.Name = "Ionic.Zip") Then
+            ElseIf (assemblyName.Name = "DotNetZip") Then
                 Return System.Reflection.Assembly.Load(My.Resources.Ionic_Zip)
             Else
                 ' Other names fall through to the usual load failure.
