@@ -3,8 +3,13 @@
 # the launcher, each under Mono (and under Xvfb when there is no DISPLAY).
 set -euo pipefail
 cd "$(dirname "$0")"
-dotnet build tests/Launcher.Tests -nologo -v q
-export MONO_IOMAP=all
+for project in tests/Launcher.Tests stubs/WScript; do dotnet build $project -nologo -v q; done
+mkdir -p stubs/kernel32/bin
+gcc -shared -fPIC -Wall -o stubs/kernel32/bin/libkernel32.so stubs/kernel32/kernel32.c
+for out in src/bin/Debug/net48 tests/Launcher.Tests/bin/Debug/net48; do
+    cp stubs/WScript/bin/Debug/net48/WScript.dll $out/
+done
+export MONO_IOMAP=all LD_PRELOAD=$PWD/stubs/kernel32/bin/libkernel32.so MONO_REGISTRY_PATH=$PWD/stubs/registry
 if [ -z "${DISPLAY:-}" ]; then
     n=99; while [ -e /tmp/.X$n-lock ]; do n=$((n + 1)); done
     Xvfb :$n -screen 0 1024x768x24 >/dev/null 2>&1 & trap "kill $!" EXIT

@@ -662,6 +662,9 @@ Public Class AutoUpdate
     End Sub
     Private Sub AutoUpdate_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
+            InstallDir = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Ember Online - InstallDir\"
+
+            CPath = DBRead(InstallDir & "Important.dat", "Path", "Dir", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Ember Online") & "\"
             Dim args As String() = System.Environment.GetCommandLineArgs
             For Each s In args
                 If s = "fixperm" Then
@@ -671,9 +674,6 @@ Public Class AutoUpdate
                     End
                 End If
             Next
-            InstallDir = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Ember Online - InstallDir\"
-
-            CPath = DBRead(InstallDir & "Important.dat", "Path", "Dir", Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Ember Online") & "\"
         Catch ex As Exception
             Label1.Text = "Error: Unknown Error"
             WriteLog("Unknown Error, but caught the exception.", ex)
