@@ -8,26 +8,36 @@ Imports System.Net
 Module Harness
     Public ReadOnly Root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../"))
     Public ReadOnly InstallDir As String = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "/Ember Online - InstallDir/"
+    ' Points inside the main window's buttons as Mono lays them out, and a proxy nothing answers.
+    Public Const LaunchGame As String = "90 185", ExitButton As String = "290 185", NoServer As String = "http://127.0.0.1:9"
 
     Function NewFolder() As String
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
     End Function
 
     ''' <summary>
+    ''' Until disposed, answers each dialog other than the forms given (a message box, the folder
+    ''' dialog) with its accept button, and adds its caption to messages.
+    ''' </summary>
+    Function AnswerDialogs(ByVal messages As List(Of String), ByVal ParamArray own As Form()) As Timer
+        Dim watcher As New Timer With {.Interval = 500, .Enabled = True}
+        AddHandler watcher.Tick, Sub()
+                                     For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) Not own.Contains(f) AndAlso f.AcceptButton IsNot Nothing).ToList()
+                                         messages?.Add(box.Text)
+                                         CType(box.AcceptButton, Button).PerformClick()
+                                     Next
+                                 End Sub
+        Return watcher
+    End Function
+
+    ''' <summary>
     ''' Shows the main window with the update server reached through proxy, and pumps messages
-    ''' until the update check ends. A message box is answered with OK and its caption added to
-    ''' messages.
+    ''' until the update check ends, answering dialogs as AnswerDialogs does.
     ''' </summary>
     Function ShowLauncher(ByVal proxy As String, Optional ByVal messages As List(Of String) = Nothing) As AutoUpdate
         WebRequest.DefaultWebProxy = New WebProxy(proxy)
         Dim window As AutoUpdate = Global.Launcher.My.MyProject.Forms.AutoUpdate
-        Using watcher As New Timer With {.Interval = 500, .Enabled = True}
-            AddHandler watcher.Tick, Sub()
-                                         For Each box As Form In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot window).ToList()
-                                             messages?.Add(box.Text)
-                                             CType(box.AcceptButton, Button).PerformClick()
-                                         Next
-                                     End Sub
+        Using AnswerDialogs(messages, window)
             window.Show()
             Dim deadline As Date = Now.AddSeconds(60)
             Do Until window.Button1.Enabled OrElse Now > deadline
@@ -39,17 +49,18 @@ Module Harness
     End Function
 
     ''' <summary>
-    ''' Runs Launcher.exe under mono with the update server reached through proxy, clicking Launch
-    ''' Game when clickPlay is set, and returns what it and the game print once it ends.
+    ''' Runs Launcher.exe under mono with the update server reached through proxy, clicking the
+    ''' point given of its window (LaunchGame or ExitButton) until it ends, and returns what it and
+    ''' the game print.
     ''' </summary>
-    Function RunLauncher(ByVal proxy As String, ByVal clickPlay As Boolean) As String
+    Function RunLauncher(ByVal proxy As String, Optional ByVal click As String = Nothing) As String
         Dim start As New ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Launcher.exe") & """") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         start.EnvironmentVariables("http_proxy") = proxy
         Using launcher As Process = Process.Start(start)
             Dim output As Task(Of String) = launcher.StandardOutput.ReadToEndAsync()
             Dim deadline As Date = Now.AddSeconds(60)
             Do Until launcher.WaitForExit(500) OrElse Now > deadline
-                If clickPlay Then Process.Start("xdotool", "search --onlyvisible --name ""^Ember Online - Launcher$"" mousemove --window %1 90 185 click 1").WaitForExit()
+                If click IsNot Nothing Then Process.Start("xdotool", "search --onlyvisible --name ""^Ember Online - Launcher$"" mousemove --window %1 " & click & " click 1").WaitForExit()
             Loop
             Dim ended As Boolean = launcher.HasExited
             If Not ended Then launcher.Kill()
@@ -65,13 +76,13 @@ End Module
 Class GameFolder
     Implements IDisposable
     Public ReadOnly Folder As String = NewFolder()
-    Private ReadOnly important As String = InstallDir & "Important.dat"
+    Public ReadOnly Important As String = InstallDir & "Important.dat"
     Private ReadOnly saved As Byte()
 
     Sub New()
         Directory.CreateDirectory(InstallDir)
-        saved = If(File.Exists(important), File.ReadAllBytes(important), Nothing)
-        File.WriteAllText(important, "[Path]" & vbCrLf & "Dir=" & Folder & vbCrLf)
+        saved = If(File.Exists(Important), File.ReadAllBytes(Important), Nothing)
+        File.WriteAllText(Important, "[Path]" & vbCrLf & "Dir=" & Folder & vbCrLf)
     End Sub
 
     ''' <summary>
@@ -86,7 +97,7 @@ Class GameFolder
     End Function
 
     Sub Dispose() Implements IDisposable.Dispose
-        If saved Is Nothing Then File.Delete(important) Else File.WriteAllBytes(important, saved)
+        If saved Is Nothing Then File.Delete(Important) Else File.WriteAllBytes(Important, saved)
     End Sub
 End Class
 

@@ -33,7 +33,7 @@ Public Class UpdateTests
     Public Sub LaunchGameStartsTheGameAndTheLauncherEnds()
         Using game As New GameFolder, server As New UpdateServer
             game.Install("1.0.2.0")
-            Assert.Contains("Ember Online 1.0.2.0 started", RunLauncher(server.Proxy, clickPlay:=True))
+            Assert.Contains("Ember Online 1.0.2.0 started", RunLauncher(server.Proxy, LaunchGame))
         End Using
     End Sub
 
@@ -42,7 +42,7 @@ Public Class UpdateTests
         Using game As New GameFolder, server As New UpdateServer
             game.Install("1.0.2.0")
             File.WriteAllText(Path.Combine(game.Folder, "Settings.dat"), "[Startup]" & vbCrLf & "AutoLaunch=True" & vbCrLf)
-            Assert.Contains("Ember Online 1.0.2.0 started", RunLauncher(server.Proxy, clickPlay:=False))
+            Assert.Contains("Ember Online 1.0.2.0 started", RunLauncher(server.Proxy))
         End Using
     End Sub
 

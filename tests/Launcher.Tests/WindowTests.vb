@@ -4,7 +4,7 @@ Public Class WindowTests
     <Fact>
     Public Sub ShownWindowUsesImportantDatMakesItsShortcutPassesTheNetCheckAndReportsNoConnection()
         Dim messages As New List(Of String)
-        Using game As New GameFolder, window As AutoUpdate = ShowLauncher("http://127.0.0.1:9", messages)
+        Using game As New GameFolder, window As AutoUpdate = ShowLauncher(NoServer, messages)
             Assert.Equal(game.Folder & "\", CPath)
             Assert.True(File.Exists(Path.Combine(game.Folder, "eol.lnk")))
             Assert.Empty(messages)
