@@ -6,6 +6,7 @@ Ember Online.tmp", then the launcher's own version (Version in src/Launcher.vbpr
 import hashlib, os, re, subprocess, zipfile
 
 VERSIONS = ["1.0.1.0", "1.0.2.0"]
+md5 = lambda data: hashlib.md5(data).hexdigest()
 stubs = os.path.dirname(os.path.dirname(os.path.abspath(__file__)))
 out = os.path.join(stubs, "server", "data", "autoUpdate")
 launcher = re.search(r"<Version>(.*)</Version>", open(os.path.join(stubs, "..", "src", "Launcher.vbproj")).read()).group(1)
@@ -19,7 +20,6 @@ for version in VERSIONS:
     with zipfile.ZipFile(package, "w") as z:
         z.writestr("Ember Online.tmp", exe)
         z.writestr("game.dat", "Ember Online data " + version)
-    md5 = lambda data: hashlib.md5(data).hexdigest()
     lines.insert(0, "|".join([version, md5(open(package, "rb").read()), md5(exe)]))
 with open(os.path.join(out, "eo.version"), "w", newline="") as f:
     f.write("\r\n".join(lines))
