@@ -6,6 +6,9 @@ set -euo pipefail
 cd "$(dirname "$0")"
 for project in tests/Launcher.Tests stubs/WScript; do dotnet build $project -nologo -v q; done
 python3 stubs/server/make_data.py
+# Mono trusts the update server stand-in's certificate from its user store, named by subject hash.
+trust=~/.config/.mono/new-certs/Trust; mkdir -p $trust
+cp stubs/server/tls/cert.pem $trust/$(openssl x509 -hash -noout -in stubs/server/tls/cert.pem).0
 mkdir -p stubs/kernel32/bin stubs/user32/bin
 gcc -shared -fPIC -Wall -o stubs/kernel32/bin/libkernel32.so stubs/kernel32/kernel32.c
 gcc -shared -fPIC -Wall -o stubs/user32/bin/libuser32.so stubs/user32/user32.c

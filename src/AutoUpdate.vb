@@ -10,7 +10,7 @@ Imports Ionic.Zip
 Imports Microsoft.Win32
 Public Class AutoUpdate
     Private finished As Boolean = False
-    Private domain As String = "http://updates.example/autoUpdate/"
+    Private domain As String = "https://updates.example/autoUpdate/"
     Private versonFile As String = domain & "eo.version"
     Private downloaded As Boolean = False
     Private totalFiles As Integer
@@ -46,7 +46,7 @@ Public Class AutoUpdate
             Try
                 updateFileResponse = DirectCast(updateFileRequest.GetResponse(), HttpWebResponse)
             Catch ex As Exception
-                Label1.Text = "Cannot get update details, are you connected to the internet and is http://updates.example up?"
+                Label1.Text = "Cannot get update details, are you connected to the internet and is https://updates.example up?"
                 cpbMain.Bar1.Value = 0
                 cpbMain.Bar2.Value = 0
                 finished = True
@@ -74,7 +74,7 @@ Public Class AutoUpdate
                 Dim currentVersion = New Version(Application.ProductVersion)
                 If thisRelease <> currentVersion Then
                     If MessageBox.Show(Me, "There is a new launcher version! This file must be downloaded manually. Click OK to open a page to the file.", "New Launcher Version Detected!", MessageBoxButtons.OK, MessageBoxIcon.Hand) = DialogResult.OK Then
-                        Process.Start("http://updates.example/")
+                        Process.Start("https://updates.example/")
                     End If
                     Label1.Text = "Please download the new launcher manually first!"
                     cpbMain.Bar1.Value = 0

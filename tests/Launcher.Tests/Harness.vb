@@ -103,7 +103,7 @@ End Class
 
 ''' <summary>
 ''' The update server stand-in serving a copy of the data that stubs/server/make_data.py makes,
-''' until disposed. Requests holds the path of each request.
+''' until disposed. Requests holds the address of each request.
 ''' </summary>
 Class UpdateServer
     Implements IDisposable

@@ -4,11 +4,12 @@ Public Class UpdateTests
     ' eo.version as made by stubs/server/make_data.py: line 0 is 1.0.2.0, line 1 is 1.0.1.0, line 2
     ' the launcher's own version.
     Private Shared ReadOnly NoChecksum As New String("0"c, 32)
+    Private Const UpdateAddress As String = "https://updates.example/autoUpdate/"
 
     <Fact>
     Public Sub NothingInstalledGetsEveryListedVersionOldestFirst()
         Using game As New GameFolder, server As New UpdateServer, window As AutoUpdate = ShowLauncher(server.Proxy)
-            Assert.Equal({"/autoUpdate/eo.version", "/autoUpdate/1.0.1.0/package.zip", "/autoUpdate/1.0.2.0/package.zip"}, server.Requests)
+            Assert.Equal({UpdateAddress & "eo.version", UpdateAddress & "1.0.1.0/package.zip", UpdateAddress & "1.0.2.0/package.zip"}, server.Requests)
             Assert.Equal("1.0.2.0", FileVersionInfo.GetVersionInfo(Path.Combine(game.Folder, "Ember Online.exe")).ProductVersion)
             Assert.Equal("Ember Online data 1.0.2.0", File.ReadAllText(Path.Combine(game.Folder, "game.dat")))
             Assert.Equal("You are up to date!", window.Label1.Text)
@@ -22,7 +23,7 @@ Public Class UpdateTests
         Using game As New GameFolder, server As New UpdateServer
             game.Install("1.0.2.0")
             Using window As AutoUpdate = ShowLauncher(server.Proxy)
-                Assert.Equal({"/autoUpdate/eo.version"}, server.Requests)
+                Assert.Equal({UpdateAddress & "eo.version"}, server.Requests)
                 Assert.Equal("Launch Game", window.btnPlay.Text)
                 Assert.True(window.btnPlay.Enabled)
             End Using
@@ -66,7 +67,7 @@ Public Class UpdateTests
         Using game As New GameFolder, server As New UpdateServer
             server.Edit(1, 1, NoChecksum)
             Using window As AutoUpdate = ShowLauncher(server.Proxy)
-                Assert.Equal(3, server.Requests.Where(Function(request) request = "/autoUpdate/1.0.1.0/package.zip").Count())
+                Assert.Equal(3, server.Requests.Where(Function(request) request = UpdateAddress & "1.0.1.0/package.zip").Count())
                 Assert.Equal("Error: File download failed, please try again later!", window.Label1.Text)
                 Assert.Equal("Cannot Launch!", window.btnPlay.Text)
                 Assert.Contains("could not be download and verified", game.Log())
