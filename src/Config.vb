@@ -26,8 +26,8 @@ Public Class Config
             CenterFormShow(Me, Loading)
             System.Windows.Forms.Application.DoEvents()
 
-            ' Only files are counted here, so a folder holding just subfolders is accepted.
-            If Directory.GetFiles(fullpath).Length > 0 Then
+            ' Files and subfolders both count, so only an empty folder is accepted.
+            If Directory.GetFileSystemEntries(fullpath).Length > 0 Then
                 MessageBox.Show("The selected directory MUST be empty!")
                 Loading.Close()
                 Me.Visible = True

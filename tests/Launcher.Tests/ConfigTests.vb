@@ -33,19 +33,22 @@ Public Class ConfigTests
     End Sub
 
     <Fact>
-    Public Sub ChangePathRefusesAFolderThatHoldsFiles()
-        Using game As New GameFolder
-            Dim target As String = NewFolder()
-            File.WriteAllText(Path.Combine(target, "other.dat"), "other")
-            Dim messages As New List(Of String)
-            ChangePath(target, messages)
-            ' The folder dialog, then the untitled "The selected directory MUST be empty!" box.
-            Assert.Equal({"Browse For Folder", ""}, messages)
-            Assert.Equal(game.Folder & "\", CPath)
-            Assert.Equal(game.Folder, DBRead(game.Important, "Path", "Dir", ""))
-            Assert.True(File.Exists(Path.Combine(game.Folder, "eol.lnk")))
-            Assert.Equal({Path.Combine(target, "other.dat")}, Directory.GetFiles(target))
-        End Using
+    Public Sub ChangePathRefusesAFolderThatIsNotEmpty()
+        ' One target holds a file, the other only a sub-folder.
+        For Each entry As String In {"other.dat", "other"}
+            Using game As New GameFolder
+                Dim target As String = NewFolder()
+                If entry = "other.dat" Then File.WriteAllText(Path.Combine(target, entry), "other") Else Directory.CreateDirectory(Path.Combine(target, entry))
+                Dim messages As New List(Of String)
+                ChangePath(target, messages)
+                ' The folder dialog, then the untitled "The selected directory MUST be empty!" box.
+                Assert.Equal({"Browse For Folder", ""}, messages)
+                Assert.Equal(game.Folder & "\", CPath)
+                Assert.Equal(game.Folder, DBRead(game.Important, "Path", "Dir", ""))
+                Assert.True(File.Exists(Path.Combine(game.Folder, "eol.lnk")))
+                Assert.Equal({Path.Combine(target, entry)}, Directory.GetFileSystemEntries(target))
+            End Using
+        Next
     End Sub
 
     <Fact>
