@@ -257,6 +257,7 @@ Public Class AutoUpdate
                                         e.Extract(DirectoryToExtractTo, ExtractExistingFileAction.OverwriteSilently)
                                     Catch ex As Exception
                                         WriteLog("We could not extract data. This could be due to an AV deleting the files, or simply the files could NOT be written. Try deleting your C:/ProgramData/Ember Online/ files first (C:/ProgramData is a hidden folder!). If you have an AV program that blocks the file, please submit the false positive to the forums.", ex)
+                                        Throw
                                     End Try
                                 Next
                                 RemoveHandler zip.ExtractProgress, AddressOf MyExtractProgress

@@ -89,6 +89,19 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
+    Public Sub PackageFileThatCannotBeWrittenFailsTheUpdate()
+        Using game As New GameFolder, server As New UpdateServer
+            ' A folder stands where the package's game.dat goes.
+            Directory.CreateDirectory(Path.Combine(game.Folder, "game.dat"))
+            Using window As AutoUpdate = ShowLauncher(server.Proxy)
+                Assert.Equal("Error: Update failed, please try again later! (1)", window.Label1.Text)
+                Assert.Equal("Cannot Launch!", window.btnPlay.Text)
+                Assert.Contains("We could not extract data", game.Log())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub ListedVersionThatLeavesTheInstalledVersionFails()
         Using game As New GameFolder, server As New UpdateServer
             game.Install("1.0.2.0")
