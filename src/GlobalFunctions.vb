@@ -80,11 +80,11 @@ Module GlobalFunctions
         Try
             Dim dInfo As New DirectoryInfo(fullPath)
             Dim dSecurity As DirectorySecurity = dInfo.GetAccessControl()
-            ' This gives built-in Users full control. NoPropagateInherit limits inheritance to
-            ' direct children only. Any failure is swallowed.
+            ' This gives built-in Users full control, inherited by every file and folder below.
+            ' Any failure is swallowed.
             dSecurity.AddAccessRule(
                 New FileSystemAccessRule(New System.Security.Principal.SecurityIdentifier(Security.Principal.WellKnownSidType.BuiltinUsersSid, Nothing),
-                FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.NoPropagateInherit, AccessControlType.Allow))
+                FileSystemRights.FullControl, InheritanceFlags.ContainerInherit Or InheritanceFlags.ObjectInherit, PropagationFlags.None, AccessControlType.Allow))
             dInfo.SetAccessControl(dSecurity)
         Catch
         End Try
