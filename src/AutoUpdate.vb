@@ -59,6 +59,7 @@ Public Class AutoUpdate
 
             Dim reader As New StreamReader(updateFileResponse.GetResponseStream())
             Dim allTheDaneList As String() = reader.ReadToEnd.Split(vbCr)
+            updateFileResponse.Close()
 
             Dim oCount = -1
             Dim oOcount = 0

@@ -104,11 +104,12 @@ Module GlobalFunctions
     End Sub
     Public Sub CheckIfRunningAndKill()
         Try
-            ' Every matching process is killed without waiting for it to exit, and failures are
+            ' Every matching process is killed and waited for until it has exited, and failures are
             ' ignored.
             Dim procList = Process.GetProcesses().Where(Function(proc) proc.ProcessName = "Ember Online")
             For Each target As Process In procList
                 target.Kill()
+                target.WaitForExit()
             Next
         Catch
         End Try
