@@ -12,7 +12,7 @@ tls.load_cert_chain(os.path.join(here, "cert.pem"), os.path.join(here, "key.pem"
 
 
 class Handler(http.server.SimpleHTTPRequestHandler):
-    scheme = "http://"
+    tunnel = None  # the host that a CONNECT named; what follows on that connection is TLS
 
     def translate_path(self, path):
         return super().translate_path(urllib.parse.urlsplit(path).path)
@@ -22,10 +22,10 @@ class Handler(http.server.SimpleHTTPRequestHandler):
         self.end_headers()
         self.request = tls.wrap_socket(self.request, server_side=True)
         self.setup()
-        self.scheme, self.host, self.close_connection = "https://", self.path.split(":")[0], False
+        self.tunnel, self.close_connection = self.path.split(":")[0], False
 
     def do_GET(self):
-        print(self.path if self.scheme == "http://" else self.scheme + self.host + self.path, flush=True)
+        print(self.path if self.tunnel is None else "https://" + self.tunnel + self.path, flush=True)
         super().do_GET()
 
     def log_message(self, *args):
