@@ -19,9 +19,8 @@ export MONO_IOMAP=all LD_PRELOAD=$PWD/stubs/kernel32/bin/libkernel32.so MONO_REG
 pids=()
 trap 'kill ${pids[@]} 2>/dev/null || true' EXIT
 if [ -z "${DISPLAY:-}" ]; then
-    n=99; while [ -e /tmp/.X$n-lock ]; do n=$((n + 1)); done
-    Xvfb :$n -screen 0 1024x768x24 >/dev/null 2>&1 & pids+=($!)
-    export DISPLAY=:$n; sleep 1
+    exec 4< <(Xvfb -displayfd 1 -screen 0 1024x768x24 2>/dev/null); pids+=($!)
+    read -r n <&4; export DISPLAY=:$n
 fi
 case "${1:-}" in
     test) mono "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
