@@ -11,7 +11,7 @@ Imports Microsoft.Win32
 Public Class AutoUpdate
     Private finished As Boolean = False
     Private domain As String = "https://updates.example/autoUpdate/"
-    Private versonFile As String = domain & "eo.version"
+    Private versionFile As String = domain & "eo.version"
     Private downloaded As Boolean = False
     Private totalFiles As Integer
     Private totalCount As Integer
@@ -20,18 +20,18 @@ Public Class AutoUpdate
     Private sizeSmall As Integer = 218
     Private sizeLarge As Integer = 400
     Private sizeUp As Boolean = False
-    Private a%, b% 'X & Y coordinates.
+    Private offsetX%, offsetY% 'X & Y coordinates.
     Private newPoint As New Point
     Friend Declare Function MoveWindow Lib "user32.dll" (ByVal hWnd As IntPtr, ByVal X As Integer, ByVal Y As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal bRepaint As Boolean) As Boolean
-    Private Sub ab_MouseDown(sender As Object, e As MouseEventArgs) Handles Me.MouseDown, pBoxMain.MouseDown
-        a = Control.MousePosition.X - Me.Location.X 'get mouse position.
-        b = Control.MousePosition.Y - Me.Location.Y 'get mouse position.
+    Private Sub Drag_MouseDown(sender As Object, e As MouseEventArgs) Handles Me.MouseDown, pBoxMain.MouseDown
+        offsetX = Control.MousePosition.X - Me.Location.X 'get mouse position.
+        offsetY = Control.MousePosition.Y - Me.Location.Y 'get mouse position.
     End Sub
-    Private Sub ab_MouseMove(sender As Object, e As MouseEventArgs) Handles Me.MouseMove, pBoxMain.MouseMove
+    Private Sub Drag_MouseMove(sender As Object, e As MouseEventArgs) Handles Me.MouseMove, pBoxMain.MouseMove
         If (e.Button = MouseButtons.Left) Then 'only move if it's left mouse button.
             newPoint = Control.MousePosition 'get mouse position.
-            newPoint.X -= (a) 'get form position which is relative to mouse.
-            newPoint.Y -= (b) 'get form position which is relative to mouse.
+            newPoint.X -= offsetX 'get form position which is relative to mouse.
+            newPoint.Y -= offsetY 'get form position which is relative to mouse.
             Me.Location = newPoint 'assign form new position.
         End If
     End Sub
@@ -40,8 +40,8 @@ Public Class AutoUpdate
             chkLaunch.Checked = CBool(DBRead(CPath & "Settings.dat", "Startup", "AutoLaunch", "False"))
             Dim updates As VersionData()
             finished = False
-            Dim webg As New System.Net.WebClient
-            Dim updateFileRequest As HttpWebRequest = WebRequest.Create(versonFile)
+            Dim downloader As New System.Net.WebClient
+            Dim updateFileRequest As HttpWebRequest = WebRequest.Create(versionFile)
             Dim updateFileResponse As HttpWebResponse
             Try
                 updateFileResponse = DirectCast(updateFileRequest.GetResponse(), HttpWebResponse)
@@ -58,20 +58,20 @@ Public Class AutoUpdate
             End Try
 
             Dim reader As New StreamReader(updateFileResponse.GetResponseStream())
-            Dim allTheDaneList As String() = reader.ReadToEnd.Split(vbCr)
+            Dim versionLines As String() = reader.ReadToEnd.Split(vbCr)
             updateFileResponse.Close()
 
-            Dim oCount = -1
-            Dim oOcount = 0
+            Dim lastPendingCount = -1
+            Dim pendingCount = 0
 
             Try
-                updates = New VersionData(allTheDaneList.Count - 2) {}
-                For i = 0 To allTheDaneList.Count - 2
-                    allTheDaneList(i) = allTheDaneList(i).Replace(vbCr, "").Replace(vbLf, "")
-                    Dim parts() As String = Split(allTheDaneList(i), "|")
+                updates = New VersionData(versionLines.Count - 2) {}
+                For i = 0 To versionLines.Count - 2
+                    versionLines(i) = versionLines(i).Replace(vbCr, "").Replace(vbLf, "")
+                    Dim parts() As String = Split(versionLines(i), "|")
                     updates(i) = New VersionData(parts(0).Trim, parts(1).Trim, parts(2).Trim)
                 Next
-                Dim thisRelease = New Version(allTheDaneList(allTheDaneList.Count - 1).Trim)
+                Dim thisRelease = New Version(versionLines(versionLines.Count - 1).Trim)
                 Dim currentVersion = New Version(Application.ProductVersion)
                 If thisRelease <> currentVersion Then
                     If MessageBox.Show(Me, "There is a new launcher version! This file must be downloaded manually. Click OK to open a page to the file.", "New Launcher Version Detected!", MessageBoxButtons.OK, MessageBoxIcon.Hand) = DialogResult.OK Then
@@ -102,8 +102,8 @@ Public Class AutoUpdate
             totalFiles = 0
             totalCount = 0
 
-            AddHandler webg.DownloadFileCompleted, AddressOf DownloadFileCallback2
-            AddHandler webg.DownloadProgressChanged, AddressOf DownloadProgressCallback
+            AddHandler downloader.DownloadFileCompleted, AddressOf DownloadFileCallback2
+            AddHandler downloader.DownloadProgressChanged, AddressOf DownloadProgressCallback
 
             Dim fvi As FileVersionInfo
             Dim Vers As Version
@@ -123,13 +123,13 @@ Public Class AutoUpdate
             End Try
             For Each update As VersionData In updates
                 If New Version(update.Version) > Vers Then
-                    oOcount += 1
+                    pendingCount += 1
                 Else
                     Exit For
                 End If
             Next
 
-            If oOcount = 0 Then
+            If pendingCount = 0 Then
                 cpbMain.Bar1.Value = cpbMain.Bar1.Maximum
                 cpbMain.Bar2.Value = cpbMain.Bar2.Maximum
                 btnPlay.Enabled = True
@@ -153,14 +153,14 @@ Public Class AutoUpdate
             End While
             CheckIfRunningAndKill()
             Dim filedoneCount = 0
-            Dim totalFileCount = oOcount * 2
+            Dim totalFileCount = pendingCount * 2
             cpbMain.Bar1.Maximum = 100
             cpbMain.Bar2.Maximum = 100
             btnPlay.Text = "Updating."
 
             While Not finished
                 downloaded = False
-                oOcount = 0
+                pendingCount = 0
                 totalCount = 0
                 totalFiles = 0
 
@@ -179,13 +179,13 @@ Public Class AutoUpdate
                 End Try
                 For Each update As VersionData In updates
                     If New Version(update.Version) > Vers Then
-                        oOcount += 1
+                        pendingCount += 1
                     Else
                         Exit For
                     End If
                 Next
 
-                If oOcount = 0 Then
+                If pendingCount = 0 Then
                     tmrCheck.Enabled = False
                     Application.DoEvents()
                     btnPlay.Text = "Launch Game"
@@ -215,8 +215,8 @@ Public Class AutoUpdate
                 If Not finished Then
                     cpbMain.Bar2.Value = 0
 
-                    If oOcount <> oCount Then
-                        Label1.Text = oOcount & " update(s) remaining."
+                    If pendingCount <> lastPendingCount Then
+                        Label1.Text = pendingCount & " update(s) remaining."
                         Application.DoEvents()
                         Try
                             Dim oRetry As Integer = 0
@@ -237,12 +237,12 @@ Public Class AutoUpdate
                                 If File.Exists(CPath & "package.zip") Then
                                     File.Delete(CPath & "package.zip")
                                 End If
-                                webg.DownloadFileAsync(New Uri(domain & Trim(updates(oOcount - 1).Version) & "/package.zip"), CPath & "package.zip")
+                                downloader.DownloadFileAsync(New Uri(domain & Trim(updates(pendingCount - 1).Version) & "/package.zip"), CPath & "package.zip")
                                 Do
                                     Thread.Sleep(50)
                                     Application.DoEvents()
                                 Loop While downloaded = False
-                            Loop Until hash_generator(CPath & "package.zip") = updates(oOcount - 1).CheckSumZip
+                            Loop Until hash_generator(CPath & "package.zip") = updates(pendingCount - 1).CheckSumZip
                             filedoneCount += 1
                             cpbMain.Bar1.Value = (filedoneCount / totalFileCount) * 100
                             Dim ZipFileToExtract As String = CPath & "package.zip"
@@ -268,7 +268,7 @@ Public Class AutoUpdate
                             filedoneCount += 1
                             cpbMain.Bar1.Value = (filedoneCount / totalFileCount) * 100
                             Try
-                                If hash_generator(CPath & "Ember Online.tmp") <> updates(oOcount - 1).CheckSumExe Then
+                                If hash_generator(CPath & "Ember Online.tmp") <> updates(pendingCount - 1).CheckSumExe Then
                                     Label1.Text = "Error: Update is invalid, please try again later! (2)"
                                     cpbMain.Bar1.Value = 0
                                     cpbMain.Bar2.Value = 0
@@ -324,7 +324,7 @@ Public Class AutoUpdate
                             WriteLog("Unknown Error, but caught the exception.", ex)
                             Exit Sub
                         End Try
-                        oCount = oOcount
+                        lastPendingCount = pendingCount
                     Else
                         'Finished me off.
                         Label1.Text = "Error: Update failed, please try again later! (3)"
@@ -463,7 +463,7 @@ Public Class AutoUpdate
             Exit Sub
         End Try
     End Sub
-    Private Sub Form1_Shown(sender As Object, e As EventArgs) Handles Me.Shown
+    Private Sub AutoUpdate_Shown(sender As Object, e As EventArgs) Handles Me.Shown
         Try
             CreateDirectory(CPath)
             CreateDirectory(InstallDir)
