@@ -24,7 +24,7 @@ Partial Class Config
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Config))
         Me.FolderBrowserDialog = New System.Windows.Forms.FolderBrowserDialog()
-        Me.btnPlay = New System.Windows.Forms.Button()
+        Me.btnChangePath = New System.Windows.Forms.Button()
         Me.Button1 = New System.Windows.Forms.Button()
         Me.Button2 = New System.Windows.Forms.Button()
         Me.SuspendLayout()
@@ -34,20 +34,20 @@ Partial Class Config
         Me.FolderBrowserDialog.Description = "Please select a folder to use. This will move over all the files and folders to t" & _
     "he directory you select! THE NEW DIRECTORY MUST BE EMPTY!"
         '
-        'btnPlay
+        'btnChangePath
         '
-        Me.btnPlay.BackColor = System.Drawing.Color.Black
-        Me.btnPlay.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
-        Me.btnPlay.FlatStyle = System.Windows.Forms.FlatStyle.System
-        Me.btnPlay.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.btnPlay.ForeColor = System.Drawing.Color.White
-        Me.btnPlay.Location = New System.Drawing.Point(13, 12)
-        Me.btnPlay.Margin = New System.Windows.Forms.Padding(4, 3, 4, 3)
-        Me.btnPlay.Name = "btnPlay"
-        Me.btnPlay.Size = New System.Drawing.Size(152, 25)
-        Me.btnPlay.TabIndex = 74
-        Me.btnPlay.Text = "Change Path"
-        Me.btnPlay.UseVisualStyleBackColor = False
+        Me.btnChangePath.BackColor = System.Drawing.Color.Black
+        Me.btnChangePath.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
+        Me.btnChangePath.FlatStyle = System.Windows.Forms.FlatStyle.System
+        Me.btnChangePath.Font = New System.Drawing.Font("Microsoft Sans Serif", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnChangePath.ForeColor = System.Drawing.Color.White
+        Me.btnChangePath.Location = New System.Drawing.Point(13, 12)
+        Me.btnChangePath.Margin = New System.Windows.Forms.Padding(4, 3, 4, 3)
+        Me.btnChangePath.Name = "btnChangePath"
+        Me.btnChangePath.Size = New System.Drawing.Size(152, 25)
+        Me.btnChangePath.TabIndex = 74
+        Me.btnChangePath.Text = "Change Path"
+        Me.btnChangePath.UseVisualStyleBackColor = False
         '
         'Button1
         '
@@ -89,7 +89,7 @@ Partial Class Config
         Me.ControlBox = False
         Me.Controls.Add(Me.Button2)
         Me.Controls.Add(Me.Button1)
-        Me.Controls.Add(Me.btnPlay)
+        Me.Controls.Add(Me.btnChangePath)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
         Me.Name = "Config"
@@ -102,7 +102,7 @@ Partial Class Config
 
     End Sub
     Friend WithEvents FolderBrowserDialog As System.Windows.Forms.FolderBrowserDialog
-    Friend WithEvents btnPlay As System.Windows.Forms.Button
+    Friend WithEvents btnChangePath As System.Windows.Forms.Button
     Friend WithEvents Button1 As System.Windows.Forms.Button
     Friend WithEvents Button2 As System.Windows.Forms.Button
 End Class

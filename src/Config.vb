@@ -7,7 +7,7 @@ Public Class Config
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         Me.Close()
     End Sub
-    Private Sub btnPlay_Click(sender As Object, e As EventArgs) Handles btnPlay.Click
+    Private Sub btnPlay_Click(sender As Object, e As EventArgs) Handles btnChangePath.Click
         Dim Folderresult As DialogResult = Me.FolderBrowserDialog.ShowDialog
 
         If Folderresult = System.Windows.Forms.DialogResult.OK Then

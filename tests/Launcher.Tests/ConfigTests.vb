@@ -9,7 +9,7 @@ Public Class ConfigTests
             config.Show(window)
             config.FolderBrowserDialog.SelectedPath = target
             Using AnswerDialogs(messages, window, config)
-                config.btnPlay.PerformClick()
+                config.btnChangePath.PerformClick()
             End Using
         End Using
     End Sub
