@@ -118,17 +118,17 @@ Module GlobalFunctions
     ''' <summary>
     ''' A single lock serializes all INI reads and writes in this process.
     ''' </summary>
-    Private ReadOnly RandomObject As New Object
+    Private ReadOnly DBLock As New Object
     Public Sub DBWrite(ByVal PathToFile As String, ByVal Section As String, ByVal Key As String, ByVal Value As String)
         On Error Resume Next
-        SyncLock RandomObject
+        SyncLock DBLock
             WritePrivateProfileString(Section, Key, Value, PathToFile)
             FlushPrivateProfileString(0, 0, 0, PathToFile)
         End SyncLock
     End Sub
     Public Function DBRead(ByVal PathToFile As String, ByVal Section As String, ByVal Key As String, ByVal Defaulted As String) As String
         On Error Resume Next
-        SyncLock RandomObject
+        SyncLock DBLock
             Dim S As String = ""
             Dim N As Int32
             ' Values longer than the 20000-character buffer come back truncated.
