@@ -431,7 +431,6 @@ Public Class AutoUpdate
         Try
             Dim objShell, MyDesktop, lnk
             objShell = CreateObject("WScript.Shell")
-            objShell = CreateObject("WScript.Shell")
             MyDesktop = objShell.SpecialFolders("Desktop")
             lnk = objShell.CreateShortcut(MyDesktop & "\Ember Online - Launcher.lnk")
             lnk.TargetPath = objShell.ExpandEnvironmentStrings(Application.StartupPath & "\Launcher.exe")
@@ -446,11 +445,10 @@ Public Class AutoUpdate
     End Sub
     Sub create_self_shortcut()
         Try
-            Dim objShell, MyDesktop, lnk
+            Dim objShell, lnk
             If File.Exists(CPath & "eol.lnk") Then
                 File.Delete(CPath & "eol.lnk")
             End If
-            objShell = CreateObject("WScript.Shell")
             objShell = CreateObject("WScript.Shell")
             lnk = objShell.CreateShortcut(CPath & "eol.lnk")
             lnk.TargetPath = objShell.ExpandEnvironmentStrings(Application.StartupPath & "\Launcher.exe")
