@@ -1,10 +1,7 @@
 Imports System.ComponentModel
-Imports System.Drawing.Drawing2D
-Imports System.Drawing.Imaging
 Imports System.Drawing.Text
 Imports System.IO
 Imports System.Net
-Imports System.Runtime.InteropServices
 Imports System.Threading
 Imports Ionic.Zip
 Imports Microsoft.Win32

@@ -1,9 +1,6 @@
 Imports System.IO
-Imports System.IO.Compression
 Imports System.Security.AccessControl
-Imports System.Security.Cryptography
 Imports System.Text
-Imports System.Windows.Forms.VisualStyles.VisualStyleElement
 
 ''' <summary>
 ''' Shared state and helpers. CPath is the game folder and is expected to end in a backslash.
