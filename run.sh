@@ -18,8 +18,9 @@ done
 export MONO_IOMAP=all LD_PRELOAD=$PWD/stubs/kernel32/bin/libkernel32.so MONO_REGISTRY_PATH=$PWD/stubs/registry
 pids=()
 trap 'kill ${pids[@]} 2>/dev/null || true' EXIT
+# -noreset: Xvfb otherwise resets when its first client leaves, and the tests' first window fails to open.
 if [ -z "${DISPLAY:-}" ]; then
-    exec 4< <(Xvfb -displayfd 1 -screen 0 1024x768x24 2>/dev/null); pids+=($!)
+    exec 4< <(Xvfb -displayfd 1 -noreset -screen 0 1024x768x24 2>/dev/null); pids+=($!)
     read -r n <&4; export DISPLAY=:$n
 fi
 case "${1:-}" in
