@@ -152,6 +152,9 @@ Class UpdateServer
 
     Sub Dispose() Implements IDisposable.Dispose
         server.Kill()
+        ' Waits until the output reader has ended too: on Mono, a reader still running after Dispose
+        ' can read from whatever file next takes its descriptor, and a File.Copy of it never ends.
+        server.WaitForExit()
         server.Dispose()
     End Sub
 End Class
