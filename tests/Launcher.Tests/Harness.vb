@@ -63,7 +63,7 @@ Module Harness
                 If click IsNot Nothing Then Process.Start("xdotool", "search --onlyvisible --name ""^Ember Online - Launcher$"" mousemove --window %1 " & click & " click 1").WaitForExit()
             Loop
             Dim ended As Boolean = launcher.HasExited
-            If Not ended Then launcher.Kill()
+            If Not ended Then launcher.Kill() : launcher.WaitForExit()
             Assert.True(ended, "the launcher did not end")
             Return output.Result
         End Using
